@@ -99,6 +99,7 @@ Public Class Form1
         Dim lines = File.ReadAllLines(filePath)
         Dim bInSection = False
         Dim bFound = False
+        Dim headerEnd = -1
         Dim sb As New System.Text.StringBuilder
 
         For Each line As String In lines
@@ -120,11 +121,13 @@ Public Class Form1
                 End If
             End If
             sb.AppendLine(line)
+            ' The first line of the section is its header.
+            If bInSection AndAlso headerEnd < 0 Then headerEnd = sb.Length
         Next
 
-        ' A missing key is appended at the end of the file, which places it in whatever section
-        ' comes last.
-        If Not bFound Then sb.AppendLine(key & " = " & value)
+        ' A missing key is inserted directly under the section header, as UpdateIniFile does. If
+        ' the file has no such section, nothing is added.
+        If Not bFound AndAlso headerEnd >= 0 Then sb.Insert(headerEnd, key & " = " & value & Environment.NewLine)
         File.WriteAllText(filePath, sb.ToString())
     End Sub
 
@@ -705,7 +708,7 @@ Public Class Form1
         Try
             Dim myIpText As String
             Using wc As New System.Net.WebClient()
-                myIpText = Await wc.DownloadStringTaskAsync("https://api.ipify.org")
+                myIpText = Await wc.DownloadStringTaskAsync(System.Configuration.ConfigurationManager.AppSettings("PublicIpUrl"))
             End Using
             Dim myIp As String = myIpText.Trim()
             ' Dots are replaced with dashes because realtime database keys cannot contain '.'. If
