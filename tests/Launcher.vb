@@ -10,7 +10,7 @@ Imports System.Threading
 Public Class Launcher
     Implements IDisposable
 
-    Public Shared ReadOnly AppDir As String = AppDomain.CurrentDomain.BaseDirectory
+    Public Shared ReadOnly AppDir As String = ProgramBaseDirectory()
     Public Shared ReadOnly Stubs As String = FindStubs()
     Public Shared ReadOnly EmulatorConfig As String = Path.Combine(AppDir, "Supermodel3-NorroRo-Streaming-ffmpeg", "Config")
     Public Shared ReadOnly HostIni As String = Path.Combine(AppDir, "01", "Config", "Supermodel.ini")
@@ -21,7 +21,7 @@ Public Class Launcher
     Public Form As Form1
     Public Property IsShown As Boolean
     Private ReadOnly _services As Process
-    Private _thread As Thread
+    Private _closed As Boolean = True
 
     ''' <summary>Lays out the stand-in files and starts the services; Start runs the program.</summary>
     Public Sub New(Optional servicesArgs As String = "")
@@ -46,25 +46,44 @@ Public Class Launcher
         _services = Process.Start(psi)
         AddHandler _services.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then Output.Enqueue(e.Data)
         _services.BeginOutputReadLine()
-        WaitUntil(Function() Output.Any(Function(l) l.Contains("listening")), "the services to start")
+        WaitUntil(Function() _services.HasExited OrElse Output.Any(Function(l) l.Contains("listening")), "the services to start")
+        Assert.False(_services.HasExited, "the services did not start")
     End Sub
 
-    ''' <summary>Runs Form1 on its own UI thread, as the program does, once its window exists.</summary>
+    ''' <summary>
+    ''' The UI thread that runs every Form1 of the test run: under Mono, awaits in a form resume
+    ''' on the first thread that ran a message loop. Application.Exit ends a loop, so it runs again.
+    ''' </summary>
+    Private Shared ReadOnly UiThread As Control = StartUiThread()
+
+    Private Shared Function StartUiThread() As Control
+        Dim ready As New ManualResetEventSlim()
+        Dim pump As Control = Nothing
+        Dim t As New Thread(Sub()
+                                pump = New Control()
+                                pump.CreateControl()
+                                ready.Set()
+                                Do
+                                    Application.Run()
+                                Loop
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        ready.Wait()
+        Return pump
+    End Function
+
+    ''' <summary>Opens a new Form1 as the program does, and waits until its window exists.</summary>
     Public Sub Start()
-        Dim created As New ManualResetEventSlim()
-        Dim f As Form1 = Nothing
         IsShown = False
-        _thread = New Thread(Sub()
-                                 f = New Form1()
-                                 AddHandler f.HandleCreated, Sub() created.Set()
-                                 AddHandler f.Shown, Sub() IsShown = True
-                                 Application.Run(f)
-                             End Sub)
-        _thread.SetApartmentState(ApartmentState.STA)
-        _thread.IsBackground = True
-        _thread.Start()
-        Assert.True(created.Wait(30000), "Form1 has no window")
+        _closed = False
+        Dim f = CType(UiThread.Invoke(Function() New Form1()), Form1)
+        AddHandler f.Shown, Sub() IsShown = True
+        AddHandler f.FormClosed, Sub() _closed = True
+        UiThread.BeginInvoke(Sub() f.Show())
         Form = f
+        WaitUntil(Function() f.IsHandleCreated, "Form1's window")
     End Sub
 
     ''' <summary>Starts the program and waits for the sign-in to enable START.</summary>
@@ -75,8 +94,9 @@ Public Class Launcher
         Return app
     End Function
 
+    ''' <summary>Waits until Form1_Load has set the host name and the sign-in has enabled START.</summary>
     Public Sub WaitForSignIn()
-        WaitUntil(Function() Ui(Function() Form.btnStart.Enabled), "the sign-in")
+        WaitUntil(Function() IsShown AndAlso Ui(Function() Form.btnStart.Enabled AndAlso Form.txtServerName.Text <> "NorroRo"), "the sign-in")
     End Sub
 
     ''' <summary>Closes the window and starts the program again on the same files.</summary>
@@ -88,11 +108,11 @@ Public Class Launcher
 
     Public Sub CloseWindow()
         Ui(Sub() Form.Close())
-        Assert.True(_thread.Join(20000), "the window did not close")
+        WaitUntil(AddressOf Closed, "the window to close")
     End Sub
 
     Public Function Closed() As Boolean
-        Return Not _thread.IsAlive
+        Return _closed
     End Function
 
     ''' <summary>Clicks a button as a user does.</summary>
@@ -167,7 +187,7 @@ Public Class Launcher
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
-            If _thread IsNot Nothing AndAlso _thread.IsAlive Then CloseWindow()
+            If Not _closed Then CloseWindow()
         Catch
         End Try
         For Each p In Process.GetProcessesByName("supermodel")
@@ -176,6 +196,16 @@ Public Class Launcher
         Try : _services.Kill() : Catch : End Try
         _services.WaitForExit(5000)
     End Sub
+
+    ''' <summary>
+    ''' The program's base directory ends with a separator, which LaunchInstance relies on; the
+    ''' test domain's has none, so it is given the program's form.
+    ''' </summary>
+    Private Shared Function ProgramBaseDirectory() As String
+        Dim setup = CType(GetType(AppDomain).GetMethod("getSetup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(AppDomain.CurrentDomain, Nothing), AppDomainSetup)
+        If Not setup.ApplicationBase.EndsWith("/") Then setup.ApplicationBase &= "/"
+        Return AppDomain.CurrentDomain.BaseDirectory
+    End Function
 
     Private Shared Function FindStubs() As String
         Dim dir = New DirectoryInfo(AppDir)
