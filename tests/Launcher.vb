@@ -111,14 +111,25 @@ Public Class Launcher
         WaitUntil(AddressOf Closed, "the window to close")
     End Sub
 
+    ''' <summary>Closed, or disposed by Application.Exit, which raises no FormClosed under Mono.</summary>
     Public Function Closed() As Boolean
-        Return _closed
+        Return _closed OrElse Form.IsDisposed
     End Function
 
     ''' <summary>Clicks a button as a user does.</summary>
     Public Sub Click(button As Button)
         Ui(Sub() button.PerformClick())
     End Sub
+
+    ''' <summary>Clicks a button whose handler opens a modal box, without waiting for it.</summary>
+    Public Sub ClickNoWait(button As Button)
+        Form.BeginInvoke(New Action(Sub() button.PerformClick()))
+    End Sub
+
+    ''' <summary>The text that the services printed.</summary>
+    Public Function Printed() As String
+        Return String.Join(vbLf, Output)
+    End Function
 
     Public Function Ui(Of T)(f As Func(Of T)) As T
         Return CType(Form.Invoke(f), T)
@@ -187,7 +198,8 @@ Public Class Launcher
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
-            If Not _closed Then CloseWindow()
+            If Not Closed() Then CloseWindow()
+            WaitUntil(AddressOf CallbackPortFree, "the sign-in to end")
         Catch
         End Try
         For Each p In Process.GetProcessesByName("supermodel")
@@ -205,6 +217,19 @@ Public Class Launcher
         Dim setup = CType(GetType(AppDomain).GetMethod("getSetup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(AppDomain.CurrentDomain, Nothing), AppDomainSetup)
         If Not setup.ApplicationBase.EndsWith("/") Then setup.ApplicationBase &= "/"
         Return AppDomain.CurrentDomain.BaseDirectory
+    End Function
+
+    ''' <summary>True once no sign-in holds the launcher's callback port.</summary>
+    Private Shared Function CallbackPortFree() As Boolean
+        Dim port = New Uri(System.Configuration.ConfigurationManager.AppSettings("DiscordRedirectUri")).Port
+        Try
+            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, port)
+            probe.Start()
+            probe.Stop()
+            Return True
+        Catch
+            Return False
+        End Try
     End Function
 
     Private Shared Function FindStubs() As String

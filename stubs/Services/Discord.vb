@@ -21,6 +21,7 @@ Public Class Discord
     Public Sub Handle(ctx As HttpListenerContext, path As String)
         Dim req = ctx.Request
         Dim auth = If(req.Headers("Authorization"), "")
+        Console.WriteLine($"discord: {req.HttpMethod} {path}")
         SyncLock Me
             If path = "/oauth2/authorize" Then
                 Dim q = req.QueryString
