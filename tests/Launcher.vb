@@ -89,8 +89,13 @@ Public Class Launcher
     ''' <summary>Starts the program and waits for the sign-in to enable START.</summary>
     Public Shared Function SignedIn(Optional servicesArgs As String = "") As Launcher
         Dim app As New Launcher(servicesArgs)
-        app.Start()
-        app.WaitForSignIn()
+        Try
+            app.Start()
+            app.WaitForSignIn()
+        Catch
+            app.Dispose()
+            Throw
+        End Try
         Return app
     End Function
 
