@@ -52,8 +52,7 @@ Public Class DiscordTests
     <Fact>
     Public Sub Posts_SlotsOnStartEditOnJoinGameOverOnStop_OnlyWhenCheckedAndConfigured()
         Using app = Launcher.SignedIn()
-            File.WriteAllText(Path.Combine(Launcher.PadDir, "js0"), "")
-            app.WaitUntil(Function() app.Ui(Function() app.Form.lblCtrlCount.Text) = "Controllers: 1", "a pad", 2)
+            app.PlugPads(1)
             app.Ui(Sub() app.Form.txtServerName.Text = "Arcade")
             app.Click(app.Form.btnStart)
             app.WaitUntil(Function() app.Printed().Contains("posted"), "the slot post")

@@ -15,9 +15,7 @@ Public Class EmulatorTests
             app.WaitUntil(Function() app.Ui(Function() app.Form.lblCtrlCount.Text) = "Controllers: 0", "no pad")
             Assert.Equal("WAN,WAN,WAN,WAN", Toggles(app))
 
-            File.WriteAllText(Path.Combine(Launcher.PadDir, "js0"), "")
-            File.WriteAllText(Path.Combine(Launcher.PadDir, "js1"), "")
-            app.WaitUntil(Function() app.Ui(Function() app.Form.lblCtrlCount.Text) = "Controllers: 2", "two pads", 2)
+            app.PlugPads(2)
             Assert.Equal("LOCAL,LOCAL,WAN,WAN", Toggles(app))
             Assert.Equal(Color.FromArgb(0, 180, 220), app.Ui(Function() app.Form.btnToggleP2.GlowColor))
 
@@ -104,8 +102,7 @@ Public Class EmulatorTests
     <Fact>
     Public Sub Start_RewritesIniFilesThenStartsFourInstances()
         Using app = Launcher.SignedIn()
-            File.WriteAllText(Path.Combine(Launcher.PadDir, "js0"), "")
-            app.WaitUntil(Function() app.Ui(Function() app.Form.lblCtrlCount.Text) = "Controllers: 1", "a pad", 2)
+            app.PlugPads(1)
             app.Ui(Sub() app.Form.txtServerName.Text = "Arcade")
 
             app.Click(app.Form.btnStart)

@@ -152,6 +152,14 @@ Public Class Launcher
         Loop
     End Sub
 
+    ''' <summary>Plugs pads js0 to js(count - 1) and waits until the window counts them.</summary>
+    Public Sub PlugPads(count As Integer)
+        For i = 0 To count - 1
+            File.WriteAllText(Path.Combine(PadDir, "js" & i), "")
+        Next
+        WaitUntil(Function() Ui(Function() Form.lblCtrlCount.Text) = "Controllers: " & count, count & " pads", 2)
+    End Sub
+
     ''' <summary>Waits for a visible message box with this caption.</summary>
     Public Function WaitForBox(caption As String) As Form
         Dim box As Form = Nothing
