@@ -88,7 +88,7 @@ Public Class DiscordAuth
     End Function
 
     ''' <summary>既定のブラウザで開く。Mono では Process.Start(url) が使えないため xdg-open を呼ぶ</summary>
-    Private Shared Sub OpenBrowser(url As String)
+    Public Shared Sub OpenBrowser(url As String)
         If Environment.OSVersion.Platform = PlatformID.Unix Then
             Process.Start("xdg-open", """" & url & """")
         Else

@@ -761,7 +761,7 @@ Public Class Form1
                                                      MessageBoxButtons.YesNo,
                                                      MessageBoxIcon.Information)
                         If result = DialogResult.Yes Then
-                            System.Diagnostics.Process.Start("https://github.com/NorvaTix/Supermodel3-NorroRo-Streaming/releases")
+                            DiscordAuth.OpenBrowser("https://github.com/NorvaTix/Supermodel3-NorroRo-Streaming/releases")
                         End If
                         Application.Exit()
                     End If
@@ -805,7 +805,7 @@ Public Class Form1
                    Not String.IsNullOrEmpty(inviteUrl) AndAlso
                    inviteUrl.StartsWith("http") Then
                     Try
-                        System.Diagnostics.Process.Start(inviteUrl)
+                        DiscordAuth.OpenBrowser(inviteUrl)
                     Catch ex As Exception
                         MessageBox.Show("Could not open the invite URL in browser: " & ex.Message)
                     End Try

@@ -18,10 +18,9 @@ Public Class DiscordTests
             Dim box = app.WaitForBox("Not a Server Member")
             Assert.Contains("Current User: visitor", Launcher.BoxText(box))
             Launcher.Answer(box, DialogResult.Yes)
-            Dim failed = app.WaitForBox("")
-            Assert.StartsWith("Could not open the invite URL", Launcher.BoxText(failed))
-            Launcher.Answer(failed, DialogResult.OK)
+            ' No failure box holds the close: the browser stand-in opened the invite
             app.WaitUntil(AddressOf app.Closed, "the window to close")
+            app.WaitUntil(Function() app.Printed().Contains("discord: GET /invite"), "the invite in the browser")
             Assert.False(app.Form.btnStart.Enabled)
         End Using
     End Sub

@@ -67,14 +67,14 @@ Public Class FirebaseTests
     End Sub
 
     <Fact>
-    Public Sub Update_NewerVersionAsksAndNoCloses()
+    Public Sub Update_NewerVersionAsksAndYesCloses()
         Using app As New Launcher()
             Launcher.Db("PUT", "lunchversion", """1.0.7""")
             app.Start()
             Dim box = app.WaitForBox("Update")
             ' The sign-in goes on behind the box; it ends before the services do
             app.WaitUntil(Function() app.Printed().Contains("GET /api/users/@me/guilds"), "the sign-in")
-            Launcher.Answer(box, DialogResult.No)
+            Launcher.Answer(box, DialogResult.Yes)
             app.WaitUntil(AddressOf app.Closed, "the window to close")
         End Using
     End Sub

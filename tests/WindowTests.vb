@@ -53,6 +53,22 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub DllFolder_LoadsALibraryByNameOnceAFormExists()
+        Dim dllDir = Path.Combine(Launcher.AppDir, "dll")
+        Directory.CreateDirectory(dllDir)
+        File.Copy(Path.Combine(Launcher.Stubs, "Services", "bin", "Services.exe"), Path.Combine(dllDir, "Services.dll"), True)
+        Try
+            Using app As New Launcher()
+                app.Start()
+                Assert.Equal("Services", Reflection.Assembly.Load("Services").GetName().Name)
+                Assert.Throws(Of FileNotFoundException)(Function() Reflection.Assembly.Load("NoSuchLibrary"))
+            End Using
+        Finally
+            Directory.Delete(dllDir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Closing_SavesHostNameAndStopsTimer()
         Using app = Launcher.SignedIn()
             Dim form = app.Form

@@ -82,6 +82,8 @@ Public Class Discord
                 End If
                 _messages(id) = content
                 Reply(ctx, 200, New JObject(New JProperty("id", id), New JProperty("channel_id", segs(3)), New JProperty("content", content)).ToString())
+            ElseIf path = "/invite" Then
+                Reply(ctx, 200, "Invite to the launcher's server", "text/plain")
             Else
                 Reply(ctx, 404, "{""message"": ""404: Not Found"", ""code"": 0}")
             End If
