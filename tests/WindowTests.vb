@@ -58,8 +58,7 @@ Public Class WindowTests
         Directory.CreateDirectory(dllDir)
         File.Copy(Path.Combine(Launcher.Stubs, "Services", "bin", "Services.exe"), Path.Combine(dllDir, "Services.dll"), True)
         Try
-            Using app As New Launcher()
-                app.Start()
+            Using Launcher.SignedIn()
                 Assert.Equal("Services", Reflection.Assembly.Load("Services").GetName().Name)
                 Assert.Throws(Of FileNotFoundException)(Function() Reflection.Assembly.Load("NoSuchLibrary"))
             End Using
