@@ -861,7 +861,7 @@ Public Class Form1
                        End Sub)
         Await Start4LinkStartAsync()
 
-        If chkDiscord.Checked AndAlso _discord.IsConfigured Then
+        If chkDiscord.Checked AndAlso _discord.IsConfigured AndAlso _isRunning Then
             ' ReDim clears the array to four Nothing entries, so the first post shows every slot
             ' empty.
             ReDim _lastSlotUsers(3)
@@ -878,6 +878,8 @@ Public Class Form1
         Dim romPath As String = workDir & GetSelectedGameRom()
 
         For slot As Integer = 1 To 4
+            ' A STOP during the launch has ended the session: the remaining slots are not started.
+            If Not _isRunning Then Exit For
             Dim exePath As String = System.IO.Path.Combine(workDir, "supermodel.exe")
             If IO.File.Exists(exePath) Then
                 Try
@@ -956,9 +958,10 @@ Public Class Form1
 
         ' ボタン状態の復元
         _isRunning = False
-        ' Both buttons end up enabled and the toggles stay disabled. CheckControllers resumes
-        ' relabeling now that _isRunning is False.
-        btnStart.Enabled = True : btnStop.Enabled = True
+        ' START comes back only once the sign-in has enabled it with the Lunch buttons; STOP stays
+        ' enabled and the toggles stay disabled. CheckControllers resumes relabeling now that
+        ' _isRunning is False.
+        btnStart.Enabled = btnLunch01.Enabled : btnStop.Enabled = True
         For i = 1 To 4
             GetToggleButton(i).Enabled = False
             ClearPlayerNames(i)

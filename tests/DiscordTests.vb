@@ -37,6 +37,23 @@ Public Class DiscordTests
     End Sub
 
     <Fact>
+    Public Sub Stop_WhileTheSignInWaitsLeavesStartDisabled()
+        Using app As New Launcher("--client-id other")
+            app.Start()
+            app.WaitUntil(Function() app.Printed().Contains("discord: GET /oauth2/authorize"), "the sign-in page")
+            app.Click(app.Form.btnStop)
+            Threading.Thread.Sleep(3000)
+            Assert.False(app.Ui(Function() app.Form.btnStart.Enabled))
+            ' The user refuses in the browser: the sign-in ends and the window closes
+            Using http As New Net.Http.HttpClient()
+                http.GetAsync(System.Configuration.ConfigurationManager.AppSettings("DiscordRedirectUri") & "?error=access_denied").Wait()
+            End Using
+            Launcher.Answer(app.WaitForBox("Authentication Error"), DialogResult.OK)
+            app.WaitUntil(AddressOf app.Closed, "the window to close")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TokenRefused_GivesTheHttpError()
         Using New Launcher("--client-secret other")
             Dim steps As New List(Of String)

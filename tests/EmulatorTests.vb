@@ -130,6 +130,15 @@ Public Class EmulatorTests
             app.WaitUntil(Function() app.Ui(Function() app.Form.btnStart.Enabled), "START", 10)
             Assert.Empty(Launcher.Instances())
             Assert.Equal("", app.Ui(Function() app.Form.lblP1User1.Text & app.Form.lblP1User2.Text))
+
+            ' STOP during the launch: the slots not yet started stay stopped and no slot post follows the game over
+            app.Click(app.Form.btnStart)
+            Threading.Thread.Sleep(500)
+            app.Click(app.Form.btnStop)
+            app.WaitUntil(Function() app.Ui(Function() app.Form.btnStart.Enabled), "START", 10)
+            Threading.Thread.Sleep(1500)
+            Assert.Empty(Launcher.Instances())
+            Assert.EndsWith("game over", app.Printed())
         End Using
     End Sub
 
