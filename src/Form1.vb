@@ -313,7 +313,7 @@ Public Class Form1
         Dim iniLines = File.ReadAllLines(iniPath).ToList()
         ' WAN writes Streaming = 1 and LOCAL writes 0. A pad connected at this slot's own index
         ' forces 0 regardless of the label.
-        Dim TogglvSumValue = If(GetToggleButton(playerIndex).Text = "WAN", "1", "0")
+        Dim streamingValue = If(GetToggleButton(playerIndex).Text = "WAN", "1", "0")
 
         ' ローカル直繋ぎの場合は常に Streaming=0
         Dim isLocal As Boolean = False
@@ -322,7 +322,7 @@ Public Class Form1
                 isLocal = _controllers(playerIndex - 1).IsConnected
             End If
         Catch : End Try
-        If isLocal Then TogglvSumValue = "0"
+        If isLocal Then streamingValue = "0"
 
         Dim inGlobal = False
         Dim streamingReplaced = False
@@ -342,7 +342,7 @@ Public Class Form1
                 End If
             End If
             If inGlobal AndAlso line.StartsWith("streaming", StringComparison.OrdinalIgnoreCase) Then
-                iniLines(i) = "Streaming = " & TogglvSumValue
+                iniLines(i) = "Streaming = " & streamingValue
                 streamingReplaced = True
             End If
             If inGlobal AndAlso line.StartsWith("servername", StringComparison.OrdinalIgnoreCase) Then
@@ -362,7 +362,7 @@ Public Class Form1
                 Dim secName = If(line.StartsWith("[") AndAlso line.EndsWith("]"),
                                   line.Substring(1, line.Length - 2).Replace(" ", "").ToLower(), "")
                 If secName = "global" Then
-                    iniLines.Insert(i + 1, "Streaming = " & TogglvSumValue)
+                    iniLines.Insert(i + 1, "Streaming = " & streamingValue)
                     Exit For
                 End If
             Next
