@@ -746,13 +746,11 @@ Public Class Form1
         Try
             Dim remoteVersion = Await _firebase.GetRemoteVersionAsync("lunchversion")
 
-            Dim newVersion = remoteVersion
-
-            If Not String.IsNullOrEmpty(newVersion) Then
+            If Not String.IsNullOrEmpty(remoteVersion) Then
                 Dim currentVersion As System.Version = Nothing
                 Dim latestVersion As System.Version = Nothing
                 If Version.TryParse(version_s, currentVersion) AndAlso
-                   Version.TryParse(newVersion, latestVersion) Then
+                   Version.TryParse(remoteVersion, latestVersion) Then
                     ' Once a newer version is found, the app exits whether or not the download is
                     ' accepted. Unparsable versions skip the check.
                     If latestVersion > currentVersion Then
