@@ -978,13 +978,13 @@ Public Class Form1
         Try
             Dim user1Lbl = GetUser1Label(playerIndex)
             Dim user2Lbl = GetUser2Label(playerIndex)
-            Dim p1Name = If(user1Lbl IsNot Nothing, user1Lbl.Text.Trim(), "")
+            Dim user1Name = If(user1Lbl IsNot Nothing, user1Lbl.Text.Trim(), "")
             ' The guard compares the displayed label text against a fixed administrator name,
             ' case-insensitively. It therefore holds only while the label shows that name.
-            Dim p2Name = If(user2Lbl IsNot Nothing, user2Lbl.Text.Trim(), "")
+            Dim user2Name = If(user2Lbl IsNot Nothing, user2Lbl.Text.Trim(), "")
             ' administrator は Kick 不可
-            If p1Name.Equals("back_norroro", StringComparison.OrdinalIgnoreCase) OrElse
-               p2Name.Equals("back_norroro", StringComparison.OrdinalIgnoreCase) Then
+            If user1Name.Equals("back_norroro", StringComparison.OrdinalIgnoreCase) OrElse
+               user2Name.Equals("back_norroro", StringComparison.OrdinalIgnoreCase) Then
                 MessageBox.Show("Administrator cannot be kicked.", "Access Denied",
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
