@@ -47,17 +47,15 @@ Public Class Form1
     ''' <summary>dll フォルダから参照アセンブリを読み込む</summary>
     Private Shared Function ResolveAssemblies(sender As Object, args As ResolveEventArgs) As Reflection.Assembly
         Dim dllDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "dll")
-        Dim result As Reflection.Assembly
         ' Only the simple name is used, so any file with that name in the dll folder is loaded
         ' regardless of the version requested. Returning Nothing lets the load fail normally.
         Dim asmName As New Reflection.AssemblyName(args.Name)
         Dim dllPath As String = Path.Combine(dllDir, asmName.Name & ".dll")
         If File.Exists(dllPath) Then
-            result = Reflection.Assembly.LoadFrom(dllPath)
+            Return Reflection.Assembly.LoadFrom(dllPath)
         Else
-            result = Nothing
+            Return Nothing
         End If
-        Return result
     End Function
 
 #Region "複数コントローラー対応"
